@@ -15,7 +15,7 @@ Public Class Main
     Public Shared Sub Run(ByVal arguments() As String)
 
         ' Load application settings
-        Dim assemblyPath As String = Process.GetCurrentProcess.MainModule.FileName
+        Dim assemblyPath As String = Application.ExecutablePath
         ' Resolved beside the running executable, not the working directory:
         ' C:\Tools\Configure.exe reads C:\Tools\Web.config.
         Dim settingsPath As String = Path.Combine(Path.GetDirectoryName(assemblyPath), SettingsFilePath)
