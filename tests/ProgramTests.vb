@@ -7,7 +7,9 @@ Public Class ProgramTests
         "<add key=""UseWindowsAuthentication"" value=""False"" /><add key=""DocumentsFolder"" value=""/srv/docs"" />" & _
         "<add key=""Other"" value=""kept"" /></appSettings><system.web /><system.serviceModel><bindings><basicHttpBinding>" & _
         "<binding name=""CustomBasicHttpBinding""><security mode=""TransportCredentialOnly"">" & _
-        "<transport clientCredentialType=""{0}"" /></security></binding></basicHttpBinding></bindings>" & _
+        "<transport clientCredentialType=""{0}"" /></security></binding><binding name=""OtherBinding"">" & _
+        "<security mode=""TransportCredentialOnly""><transport clientCredentialType=""Ntlm"" /></security></binding>" & _
+        "</basicHttpBinding></bindings>" & _
         "</system.serviceModel></configuration>"
 
     <Fact>
@@ -26,7 +28,7 @@ Public Class ProgramTests
         Assert.Equal("", values("DocumentsFolder"))
         Assert.Equal("kept", values("Other"))
         Assert.NotNull(config.Root.Element("system.web"))
-        Assert.Equal("Windows", config.Descendants("transport").Single().@clientCredentialType)
+        Assert.Equal("Windows", config.Descendants("transport").First().@clientCredentialType)
     End Sub
 
 End Class
