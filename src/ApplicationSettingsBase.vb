@@ -191,8 +191,8 @@ Public MustInherit Class ApplicationSettingsBase
     End Sub
 
     ''' <summary>
-    ''' Non-string values pass through a TypeConverter using the current culture, e.g. Integer 30
-    ''' becomes "30".
+    ''' Non-string values pass through a TypeConverter using the invariant culture, so the file
+    ''' reads the same under any regional settings, e.g. Decimal 1.5 becomes "1.5".
     ''' </summary>
     Private Function GetProperty(ByVal prop As PropertyInfo, ByVal target As Object) As String
         'if the property is based on a string just get it as it may be null,
@@ -203,7 +203,7 @@ Public MustInherit Class ApplicationSettingsBase
 
         Dim conv As TypeConverter = TypeDescriptor.GetConverter(prop.PropertyType)
         If conv.CanConvertTo(GetType(String)) Then
-            Return CType(conv.ConvertTo(prop.GetValue(target, Nothing), GetType(String)), String)
+            Return conv.ConvertToInvariantString(prop.GetValue(target, Nothing))
         Else
             Throw New ApplicationSettingsException("Unable to convert the property " & prop.Name & " (" & prop.PropertyType.Name & ") to string.")
         End If
@@ -222,7 +222,7 @@ Public MustInherit Class ApplicationSettingsBase
         If conv.CanConvertFrom(GetType(String)) Then
             ' ConvertFrom throws on text it cannot parse, and that exception leaves Load. A type
             ' with no converter only shows a message, and loading continues.
-            prop.SetValue(target, conv.ConvertFrom(value), Nothing)
+            prop.SetValue(target, conv.ConvertFromInvariantString(value), Nothing)
         Else
             MsgBox("Unable to convert '" & value & "' to property " & prop.Name & " (" & prop.PropertyType.Name & ").")
         End If

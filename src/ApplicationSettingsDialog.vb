@@ -90,9 +90,10 @@ End"
             script += ConvertDates(master)
             Dim indexesCommand As New SqlCommand(script, master)
             command.CommandTimeout = 0
-            ' Steps run in this order: base script, procedures, then indexes with date
-            ' conversions. An error stops later steps, and earlier steps stay applied. A timeout
-            ' of 0 means no limit.
+            ' Steps run in this order: service login, base script, procedures, then indexes with
+            ' date conversions. An error stops later steps, and earlier steps stay applied. A
+            ' timeout of 0 means no limit.
+            userCommand.ExecuteScalar()
             command.ExecuteScalar()
 
             procsCommand.CommandTimeout = 0
@@ -118,7 +119,9 @@ End"
     ''' empty when nothing matches.
     ''' </summary>
     Private Function ConvertDates(ByVal masterConnect As SqlConnection) As String
-        Dim query As String = "SELECT        CONCAT('update tblindexvalues set index', tblProjectIndex.dsIndex, ' =  convert(date, Index', tblProjectIndex.dsIndex, ') from tblIndexValues Where oIDProject =', tblProjectIndex.oIDProject, ' and isdate( Index', 
+        ' An empty database has no project index tables yet, and so nothing to convert.
+        Dim query As String = "IF OBJECT_ID('tblProjectIndex') IS NOT NULL AND OBJECT_ID('tblIndexType') IS NOT NULL
+SELECT        CONCAT('update tblindexvalues set index', tblProjectIndex.dsIndex, ' =  convert(date, Index', tblProjectIndex.dsIndex, ') from tblIndexValues Where oIDProject =', tblProjectIndex.oIDProject, ' and isdate( Index', 
                          tblProjectIndex.dsIndex, ') = 1')   AS Expr1
 FROM            tblProjectIndex INNER JOIN
                          tblIndexType ON tblProjectIndex.dsTypeId = tblIndexType.oID
@@ -150,6 +153,7 @@ FROM            tblProjectIndex INNER JOIN
         scriptForm.Controls.Add(scriptTextBox)
         scriptTextBox.Dock = DockStyle.Fill
         scriptForm.ShowDialog()
+        scriptForm.Dispose()
 
     End Sub
 End Class

@@ -46,7 +46,7 @@ Public Class DatabaseTests
             Assert.Equal({"Database succesfully updated."}, shown.Result)
             standIn.Kill()
             Dim received As String = standIn.StandardOutput.ReadToEnd()
-            Dim positions = {"SELECT        CONCAT(", My.Resources.FilesToaster, My.Resources.RecordsManagerProcedures, My.Resources.Indexes}.Select(Function(batch) received.IndexOf(batch)).ToArray()
+            Dim positions = {"SELECT        CONCAT(", "CREATE LOGIN [NT AUTHORITY\NETWORK SERVICE]", My.Resources.FilesToaster, My.Resources.RecordsManagerProcedures, My.Resources.Indexes}.Select(Function(batch) received.IndexOf(batch)).ToArray()
             Assert.Equal(positions.OrderBy(Function(p) p), positions)
             Assert.DoesNotContain(-1, positions)
 

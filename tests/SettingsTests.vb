@@ -12,6 +12,8 @@ Public Class SettingsTests
         <ApplicationSettingsKey("ConnStr")> _
         Public Property ConnectionString As String
 
+        Public Property Rate As Decimal
+
         Public Overrides Sub Reset()
             ConnectionString = "default"
         End Sub
@@ -57,14 +59,19 @@ Public Class SettingsTests
         Assert.Equal("default", settings.ConnectionString)
 
         IO.File.WriteAllText(file, "<configuration><appSettings><add key=""ConnStr"" value=""by key"" />" & _
-            "<add key=""ConnectionString"" value=""by name"" /></appSettings><system.web /></configuration>")
+            "<add key=""ConnectionString"" value=""by name"" /><add key=""Rate"" value=""2.5"" /></appSettings><system.web /></configuration>")
+        ' A file reads and writes the same under another regional culture.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         settings.SafeLoad()
         Assert.Equal("by key", settings.ConnectionString)
+        Assert.Equal(2.5D, settings.Rate)
 
         settings.ConnectionString = "saved"
         settings.Save()
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         Dim saved As XDocument = XDocument.Load(file)
-        Assert.Equal({"ConnStr=saved", "ConnectionString=by name"}, saved.Root.Element("appSettings").Elements().Select(Function(a) a.@key & "=" & a.@value))
+        Assert.Equal({"ConnStr=saved", "ConnectionString=by name", "Rate=2.5"}, saved.Root.Element("appSettings").Elements().Select(Function(a) a.@key & "=" & a.@value))
         Assert.NotNull(saved.Root.Element("system.web"))
     End Sub
 
