@@ -24,14 +24,14 @@ Public Class DatabaseDialog
                 cn.ConnectionString = value.ToString
             End If
 
-            objDataLinks.PromptEdit((cn))
+            objDataLinks.PromptEdit(cn)
             Dim parts() As String = cn.ConnectionString.Split(";")
             For Each pair As String In parts
-                Dim value1() As String = pair.Split("=")
-                Dim key As String = value1(0)
+                Dim keyValue() As String = pair.Split("=")
+                Dim key As String = keyValue(0)
                 Select Case key
                     Case "Provider"
-                        Console.WriteLine(value1(1))
+                        Console.WriteLine(keyValue(1))
                     ' Only these keys are kept. Provider and any other key are dropped from the
                     ' returned string.
                     Case "Integrated Security", "Persist Security Info", "Initial Catalog", "Data Source", "User ID", "Password", "Connection Timeout"
@@ -43,7 +43,7 @@ Public Class DatabaseDialog
             cn.Close()
             ' Keys come back in alphabetical order, not in the order the dialog wrote them.
             connectionArray.Sort()
-            Return MyBase.EditValue(context, provider, Join((connectionArray.ToArray), ";"))
+            Return MyBase.EditValue(context, provider, Join(connectionArray.ToArray, ";"))
 
         Catch ex As Exception
             ' OK keeps the keys collected before the failure. Cancel returns the original value
@@ -51,7 +51,7 @@ Public Class DatabaseDialog
             Select Case MsgBox("Connection did not opened successfully", MsgBoxStyle.OkCancel + MsgBoxStyle.Critical)
 
                 Case vbOK
-                    Return MyBase.EditValue(context, provider, Join((connectionArray.ToArray), ";"))
+                    Return MyBase.EditValue(context, provider, Join(connectionArray.ToArray, ";"))
                 Case vbCancel
                     Return value
             End Select
