@@ -62,19 +62,19 @@ Public Class Main
                     ).Cast(Of XmlElement).ToList.First
             Dim bindingsNode = _
                 (From c In systemServiceModelNode.ChildNodes _
-                    Where Not TypeOf c Is XmlComment AndAlso TypeOf c Is XmlElement AndAlso TypeOf c Is XmlElement AndAlso CType(c, XmlElement).Name = "bindings" _
+                    Where Not TypeOf c Is XmlComment AndAlso TypeOf c Is XmlElement AndAlso CType(c, XmlElement).Name = "bindings" _
                     ).Cast(Of XmlElement).ToList.First
             Dim basicHttpBindingNode = _
                 (From c In bindingsNode.ChildNodes _
                     Where Not TypeOf c Is XmlComment AndAlso TypeOf c Is XmlElement AndAlso CType(c, XmlElement).Name = "basicHttpBinding" _
                     ).Cast(Of XmlElement).ToList.First
 
-            Dim customBasicHttpBindingNodes = _
+            Dim bindingNodes = _
                 (From c In basicHttpBindingNode.ChildNodes _
                     Where Not TypeOf c Is XmlComment AndAlso TypeOf c Is XmlElement AndAlso CType(c, XmlElement).Name = "binding" _
                     ).Cast(Of XmlElement).ToArray
 
-            For Each bindingNode In customBasicHttpBindingNodes
+            For Each bindingNode In bindingNodes
                 ' A binding without a name attribute throws here and aborts the whole update.
                 If bindingNode.Attributes("name").Value = "CustomBasicHttpBinding" Then
 
