@@ -74,22 +74,21 @@ End"
         ' The CType is outside the Try, so an object that is not ApplicationSettings throws out of
         ' the handler.
         Dim connString As String = CType(gridSettings.SelectedObject, ApplicationSettings).ConnectionString
-        Dim master As New SqlConnection(connString)
-        master.InitializeLifetimeService()
+        Dim connection As New SqlConnection(connString)
+        connection.InitializeLifetimeService()
         Me.Cursor = Cursors.WaitCursor
         Try
-            master.Open()
-            Dim userCommand As New SqlCommand(createUser, master)
-            Dim command As New SqlCommand(script, master)
+            connection.Open()
+            Dim userCommand As New SqlCommand(createUser, connection)
+            Dim command As New SqlCommand(script, connection)
             command.CommandTimeout = 0
             script = My.Resources.RecordsManagerProcedures
-            Dim procsCommand As New SqlCommand(script, master)
+            Dim procsCommand As New SqlCommand(script, connection)
             script = My.Resources.Indexes
             ' The date conversions are generated now, before any script runs, so they reflect the
             ' tables as they are before the update.
-            script += ConvertDates(master)
-            Dim indexesCommand As New SqlCommand(script, master)
-            command.CommandTimeout = 0
+            script += ConvertDates(connection)
+            Dim indexesCommand As New SqlCommand(script, connection)
             ' Steps run in this order: service login, base script, procedures, then indexes with
             ' date conversions. An error stops later steps, and earlier steps stay applied. A
             ' timeout of 0 means no limit.
@@ -105,9 +104,9 @@ End"
         Catch ex As Exception
             MsgBox(ex.Message)
         Finally
-            master.Close()
+            connection.Close()
             Me.Cursor = Cursors.Default
-            master.Dispose()
+            connection.Dispose()
         End Try
 
     End Sub
@@ -118,7 +117,7 @@ End"
     ''' oIDProject =12 and isdate( Index3) = 1". Lines are separated by newlines, and the result is
     ''' empty when nothing matches.
     ''' </summary>
-    Private Function ConvertDates(ByVal masterConnect As SqlConnection) As String
+    Private Function ConvertDates(ByVal connection As SqlConnection) As String
         ' An empty database has no project index tables yet, and so nothing to convert.
         Dim query As String = "IF OBJECT_ID('tblProjectIndex') IS NOT NULL AND OBJECT_ID('tblIndexType') IS NOT NULL
 SELECT        CONCAT('update tblindexvalues set index', tblProjectIndex.dsIndex, ' =  convert(date, Index', tblProjectIndex.dsIndex, ') from tblIndexValues Where oIDProject =', tblProjectIndex.oIDProject, ' and isdate( Index', 
@@ -127,7 +126,7 @@ FROM            tblProjectIndex INNER JOIN
                          tblIndexType ON tblProjectIndex.dsTypeId = tblIndexType.oID
 						 where tblindextype.BaseIndexTypeId = 6
  "
-        Dim command As New SqlCommand(query, masterConnect)
+        Dim command As New SqlCommand(query, connection)
 
         Dim output As String = ""
         Dim reader As SqlDataReader = command.ExecuteReader()
